@@ -99,7 +99,8 @@ Public Class frmMain
     Private Sub frmMain_Load(sender As Object, e As EventArgs) Handles Me.Load
         Dim startupArgs As String() = System.Environment.GetCommandLineArgs()
         ' GetCommandLineArgs puts the executable path at index 0, so the source file must be the
-        ' first real argument. Started without one, index 1 does not exist.
+        ' first real argument. Started without one, the form waits for the user.
+        If startupArgs.Length < 2 Then Exit Sub
         MySourceFile = startupArgs(1)
         lblSourceFile.Text = MySourceFile
         If File.Exists(MySourceFile) = False Then
