@@ -341,7 +341,7 @@ Public Class frmMain
             Dim Mycnt As Integer = 0
 
             For Mycnt = 0 To TestsSet.Tables("Tests").Rows.Count - 1
-                Engineer = RemChrs(TestsSet.Tables(0).Rows(0).Item("TES_Inspector").ToString, True)
+                Engineer = RemChrs(TestsSet.Tables(0).Rows(Mycnt).Item("TES_Inspector").ToString, True)
                 TestResults = TestsSet.Tables(0).Rows(Mycnt).Item("TES_TestList").ToString
                 ' Despite its name, TestCount holds the key of the current test. Every result
                 ' table below is looked up by it as TES_ID.
@@ -581,10 +581,10 @@ Public Class frmMain
                     ' PatTesterSerial are written as stored.
                     WriteToFile.WriteLine(Chr(34) & AppCount & C_CSVCom & AppId & C_CSVCom & AppDescription & C_CSVCom & AppSerial & C_CSVCom & AppManufacturer & C_CSVCom & AppModel & C_CSVCom & RetestPeriod & C_CSVCom & TestSite & C_CSVCom & TestLocation & C_CSVCom & TestDate & C_CSVCom & DescTop & C_CSVCom & Desc1 & C_CSVCom & Desc2 & C_CSVCom & Desc3 & C_CSVCom & Engineer & C_CSVCom & PatTesterSerial & C_CSVCom & OverallVisualStatus & C_CSVCom & PlugStatus & C_CSVCom & LeadStatus & C_CSVCom & CaseStatus & C_CSVCom & MechanicalStatus & C_CSVCom & SafetyFeaturesStatus & C_CSVCom & VisualNotes & C_CSVCom & PolarityStatus & C_CSVCom & FailReason & C_CSVCom & AppClass & C_CSVCom & TestCode & C_CSVCom & InsulationResult & C_CSVCom & InsulationLimit & C_CSVCom & InsulationOutput & C_CSVCom & InsulationStatus & C_CSVCom & ContinuityResult & C_CSVCom & ContinuityLimit & C_CSVCom & ContinuityOutput & C_CSVCom & ContinuityStatus & C_CSVCom & LeakageResult & C_CSVCom & LeakageLimit & C_CSVCom & LeakageOutput & C_CSVCom & LeakageStatus & C_CSVCom & RCDResult1Times0Degrees & C_CSVCom & RCDResult1Times180Degrees & C_CSVCom & RCDOutput & C_CSVCom & RCDStatus & C_CSVCom & SubLeakageResult & C_CSVCom & SubLeakageLimit & C_CSVCom & SubLeakageOutput & C_CSVCom & SubLeakageStatus & C_CSVCom & LoadResult & C_CSVCom & LoadOutput & C_CSVCom & LoadStatus & C_CSVCom & ClampResult & C_CSVCom & ClampLimit & C_CSVCom & ClampStatus & C_CSVCom & TouchLeakageResult & C_CSVCom & TouchLeakageLimit & C_CSVCom & TouchLeakageOutput & C_CSVCom & TouchLeakageStatus & Chr(34))
                 End If
+                ' Result fields are blanked per test so that readings do not carry over into the
+                ' next test's row.
+                Clear_Result_Variables()
             Next
-            ' Result fields are blanked per appliance so that readings do not carry over into the
-            ' next appliance's rows.
-            Clear_Result_Variables()
         Next
 
         Clear_Asset_Variables()
