@@ -763,8 +763,8 @@ Public Class frmMain
         OpenFileDialog1.ShowDialog()
         ' The file name is reset to "" before the dialog opens, so Cancel leaves it empty and
         ' nothing changes.
+        If OpenFileDialog1.FileName = String.Empty Then Exit Sub
         MySourceFile = OpenFileDialog1.FileName
-        If MySourceFile = String.Empty Then Exit Sub
         lblSourceFile.Text = MySourceFile
         ' The destination defaults to the source folder and name with a .csv extension. For
         ' example, C:\data\site.client gives C:\data\site.csv.
