@@ -775,7 +775,7 @@ Public Class frmMain
     Private Sub cmdDestinationFile_Click(sender As System.Object, e As System.EventArgs) Handles cmdDestinationFile.Click
         With SaveFileDialog1
 
-            .CheckFileExists = True
+            .CheckFileExists = False
             .CheckPathExists = True
             'Set Default extension name
             .DefaultExt = "CSV"

@@ -72,14 +72,17 @@ Public Class JobTests
         Click("Cancel")
         Find("Open Sonel Database", gone:=True)
 
-        Click("Destination File")
-        Dialog = Find("Save CSV File")(0)
-        Xdo("key --window " & Dialog & " ctrl+a")
-        Xdo("type --window " & Dialog & " " & Quote(Other))
-        Xdo("key --window " & Dialog & " Return")
-        ' The dialog asks before overwriting the existing file.
-        Click("OK")
-        Find(Other)
+        ' A file that does not exist yet may be chosen too.
+        For Each Destination As String In {Path.Combine(Home, "new.csv"), Other}
+            Click("Destination File")
+            Dialog = Find("Save CSV File")(0)
+            Xdo("key --window " & Dialog & " ctrl+a")
+            Xdo("type --window " & Dialog & " " & Quote(Destination))
+            Xdo("key --window " & Dialog & " Return")
+            ' The dialog asks before overwriting the existing file.
+            If Destination = Other Then Click("OK")
+            Find(Destination)
+        Next
 
         Click("Convert")
         Assert.True(Program.WaitForExit(60000), "the program did not end")
