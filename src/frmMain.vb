@@ -323,7 +323,6 @@ Public Class frmMain
             AppManufacturer = RemChrs(ApplianceSet.Tables("Apps").Rows(MyCount).Item("TRE_Value3").ToString, True)
             AppModel = RemChrs(ApplianceSet.Tables("Apps").Rows(MyCount).Item("TRE_Value4").ToString, True)
             RetestPeriod = ApplianceSet.Tables("Apps").Rows(MyCount).Item("TRE_Value8").ToString
-            TestDate = ApplianceSet.Tables("Apps").Rows(MyCount).Item("TRE_Value12").ToString
             DescTop = RemChrs(ApplianceSet.Tables("Apps").Rows(MyCount).Item("TRE_Value13").ToString, True)
             Desc1 = RemChrs(ApplianceSet.Tables("Apps").Rows(MyCount).Item("TRE_Value14").ToString, True)
             Desc2 = RemChrs(ApplianceSet.Tables("Apps").Rows(MyCount).Item("TRE_Value15").ToString, True)
@@ -346,6 +345,7 @@ Public Class frmMain
                 ' Despite its name, TestCount holds the key of the current test. Every result
                 ' table below is looked up by it as TES_ID.
                 TestCount = CLng(TestsSet.Tables(0).Rows(Mycnt).Item("TESK_1_ID"))
+                TestDate = ApplianceSet.Tables("Apps").Rows(MyCount).Item("TRE_Value12").ToString
 
                 testsadaptor.Dispose()
                 TestsSet.Dispose()

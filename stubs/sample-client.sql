@@ -27,9 +27,9 @@ INSERT INTO Tree (TREK_1_ID, TRE_ParentId, TRE_ElementType, TRE_ShortName, TRE_N
          (13, 2, 2, 'A004', 'Fan heater', '', '', '', 'I', '12', '2026-01-15', '');
 INSERT INTO Config VALUES ('Language', 'en'), ('MeterSerialNumber', 'M-12345');
 
--- Appliance 10 has two tests by two engineers, appliance 11 none, appliance 13 one with no result rows.
+-- Appliance 10 has two tests by two engineers, appliance 11 none, appliance 12 a second and appliance 13 one with no result rows.
 INSERT INTO Tests VALUES (100, 10, 'joe', 'ValueVisualInspection;ValueRPE;ValueRISO;ValueRCD'), (101, 10, 'ann', 'ValueIdelta;ValuePower;ValueIClamp'),
-  (102, 12, 'Bob', 'ValueVisualInspection;ValueIEC;ValueISUB;ValueIt'), (103, 13, 'ann', 'ValueIEC');
+  (102, 12, 'Bob', 'ValueVisualInspection;ValueIEC;ValueISUB;ValueIt'), (104, 12, 'Bob', 'ValueIEC'), (103, 13, 'ann', 'ValueIEC');
 INSERT INTO ValueVisualInspection VALUES
   (100, '1' || char(2) || '0' || char(2) || '-1' || char(2) || '1' || char(2) || '1' || char(2) || 'Cracked case, "taped"', -1, '2026-03-02 09:00'),
   (102, 'all ok', 1, '2026-04-01 08:00');
