@@ -249,6 +249,9 @@ Public Class frmMain
         ApplianceAdaptor.Fill(ApplianceSet, "Apps")
         If ApplianceSet.Tables("Apps").Rows.Count() = 0 Then
             MsgBox("No Data")
+            WriteToFile.Close()
+            ApplianceAdaptor.Dispose()
+            con.Close()
             Exit Sub
         Else
             ProgressBar1.Maximum = ApplianceSet.Tables("Apps").Rows.Count
