@@ -576,6 +576,7 @@ Public Class frmMain
                 If TestResults <> String.Empty Then
                     AppCount = AppCount + 1
                     lblPrompt.Text = "Converting Appliance " & AppCount & " of " & ProgressBar1.Maximum
+                    ProgressBar1.Value = MyCount + 1
                     ' Lets the label repaint during the long loop on the UI thread.
                     Application.DoEvents()
                     ' Every field is wrapped in quotes and joined by C_CSVCom, so a quote, comma
