@@ -204,11 +204,11 @@ Public Class frmMain
         Dim testsadaptor As System.Data.SQLite.SQLiteDataAdapter
         Dim MyCount As Integer
         Dim AppCount As Long
-        Dim TestCount As Long
+        Dim TestId As Long
         Dim WriteToFile As StreamWriter
         Dim TestResults As String = String.Empty
         Dim MySiteName As String
-        TestCount = 0 : AppCount = 0
+        TestId = 0 : AppCount = 0
         ' A new connection is built on every call, so a second conversion reads the current source
         ' file.
         MyData = "Data Source = " & MySourceFile & ""
@@ -345,9 +345,8 @@ Public Class frmMain
             For Mycnt = 0 To TestsSet.Tables("Tests").Rows.Count - 1
                 Engineer = RemChrs(TestsSet.Tables(0).Rows(Mycnt).Item("TES_Inspector").ToString, True)
                 TestResults = TestsSet.Tables(0).Rows(Mycnt).Item("TES_TestList").ToString
-                ' Despite its name, TestCount holds the key of the current test. Every result
-                ' table below is looked up by it as TES_ID.
-                TestCount = CLng(TestsSet.Tables(0).Rows(Mycnt).Item("TESK_1_ID"))
+                ' Every result table below is looked up by the current test's key as TES_ID.
+                TestId = CLng(TestsSet.Tables(0).Rows(Mycnt).Item("TESK_1_ID"))
                 TestDate = ApplianceSet.Tables("Apps").Rows(MyCount).Item("TRE_Value12").ToString
 
                 testsadaptor.Dispose()
@@ -360,7 +359,7 @@ Public Class frmMain
                 If InStr(TestResults, "ValueVisualInspection") > 0 Then
                     MySQLStr = "SELECT * FROM ValueVisualInspection WHERE TES_ID=@TesId"
                     resultsadaptor = New SQLiteDataAdapter(MySQLStr, con)
-                    resultsadaptor.SelectCommand.Parameters.AddWithValue("@TesId", TestCount)
+                    resultsadaptor.SelectCommand.Parameters.AddWithValue("@TesId", TestId)
 
                     ResultsSet.Clear()
                     resultsadaptor.Fill(ResultsSet, "Results")
@@ -399,7 +398,7 @@ Public Class frmMain
                 If InStr(TestResults, "ValueIEC") > 0 Then
                     MySQLStr = "SELECT * FROM ValueIEC WHERE TES_ID=@TesId"
                     resultsadaptor = New SQLiteDataAdapter(MySQLStr, con)
-                    resultsadaptor.SelectCommand.Parameters.AddWithValue("@TesId", TestCount)
+                    resultsadaptor.SelectCommand.Parameters.AddWithValue("@TesId", TestId)
 
                     ResultsSet.Clear()
                     resultsadaptor.Fill(ResultsSet, "Results")
@@ -416,7 +415,7 @@ Public Class frmMain
                     MySQLStr = "SELECT * FROM ValueRISO WHERE TES_ID=@TesId"
 
                     resultsadaptor = New SQLiteDataAdapter(MySQLStr, con)
-                    resultsadaptor.SelectCommand.Parameters.AddWithValue("@TesId", TestCount)
+                    resultsadaptor.SelectCommand.Parameters.AddWithValue("@TesId", TestId)
 
                     ResultsSet.Clear()
                     resultsadaptor.Fill(ResultsSet, "Results")
@@ -436,7 +435,7 @@ Public Class frmMain
                     MySQLStr = "SELECT * FROM ValueRPE WHERE TES_ID=@TesId"
 
                     resultsadaptor = New SQLiteDataAdapter(MySQLStr, con)
-                    resultsadaptor.SelectCommand.Parameters.AddWithValue("@TesId", TestCount)
+                    resultsadaptor.SelectCommand.Parameters.AddWithValue("@TesId", TestId)
 
                     ResultsSet.Clear()
                     resultsadaptor.Fill(ResultsSet, "Results")
@@ -455,7 +454,7 @@ Public Class frmMain
                     MySQLStr = "SELECT * FROM ValueIdelta WHERE TES_ID=@TesId"
 
                     resultsadaptor = New SQLiteDataAdapter(MySQLStr, con)
-                    resultsadaptor.SelectCommand.Parameters.AddWithValue("@TesId", TestCount)
+                    resultsadaptor.SelectCommand.Parameters.AddWithValue("@TesId", TestId)
 
                     ResultsSet.Clear()
                     resultsadaptor.Fill(ResultsSet, "Results")
@@ -477,7 +476,7 @@ Public Class frmMain
                     MySQLStr = "SELECT * FROM ValueRCD WHERE TES_ID=@TesId"
 
                     resultsadaptor = New SQLiteDataAdapter(MySQLStr, con)
-                    resultsadaptor.SelectCommand.Parameters.AddWithValue("@TesId", TestCount)
+                    resultsadaptor.SelectCommand.Parameters.AddWithValue("@TesId", TestId)
 
                     ResultsSet.Clear()
                     resultsadaptor.Fill(ResultsSet, "Results")
@@ -497,7 +496,7 @@ Public Class frmMain
                     MySQLStr = "SELECT * FROM ValueISUB WHERE TES_ID=@TesId"
 
                     resultsadaptor = New SQLiteDataAdapter(MySQLStr, con)
-                    resultsadaptor.SelectCommand.Parameters.AddWithValue("@TesId", TestCount)
+                    resultsadaptor.SelectCommand.Parameters.AddWithValue("@TesId", TestId)
 
                     ResultsSet.Clear()
                     resultsadaptor.Fill(ResultsSet, "Results")
@@ -517,7 +516,7 @@ Public Class frmMain
                     MySQLStr = "SELECT * FROM ValuePower WHERE TES_ID=@TesId"
 
                     resultsadaptor = New SQLiteDataAdapter(MySQLStr, con)
-                    resultsadaptor.SelectCommand.Parameters.AddWithValue("@TesId", TestCount)
+                    resultsadaptor.SelectCommand.Parameters.AddWithValue("@TesId", TestId)
 
                     ResultsSet.Clear()
                     resultsadaptor.Fill(ResultsSet, "Results")
@@ -536,7 +535,7 @@ Public Class frmMain
                     MySQLStr = "SELECT * FROM ValueIClamp WHERE TES_ID=@TesId"
 
                     resultsadaptor = New SQLiteDataAdapter(MySQLStr, con)
-                    resultsadaptor.SelectCommand.Parameters.AddWithValue("@TesId", TestCount)
+                    resultsadaptor.SelectCommand.Parameters.AddWithValue("@TesId", TestId)
 
                     ResultsSet.Clear()
                     resultsadaptor.Fill(ResultsSet, "Results")
@@ -555,7 +554,7 @@ Public Class frmMain
                     MySQLStr = "SELECT * FROM ValueIt WHERE TES_ID=@TesId"
 
                     resultsadaptor = New SQLiteDataAdapter(MySQLStr, con)
-                    resultsadaptor.SelectCommand.Parameters.AddWithValue("@TesId", TestCount)
+                    resultsadaptor.SelectCommand.Parameters.AddWithValue("@TesId", TestId)
 
                     ResultsSet.Clear()
                     resultsadaptor.Fill(ResultsSet, "Results")
