@@ -206,7 +206,7 @@ Public Class frmMain
         Dim AppCount As Long
         Dim TestId As Long
         Dim WriteToFile As StreamWriter
-        Dim TestResults As String = String.Empty
+        Dim TestList As String = String.Empty
         Dim MySiteName As String
         TestId = 0 : AppCount = 0
         ' A new connection is built on every call, so a second conversion reads the current source
@@ -331,7 +331,7 @@ Public Class frmMain
             Desc2 = RemChrs(ApplianceSet.Tables("Apps").Rows(MyCount).Item("TRE_Value15").ToString, True)
             Desc3 = RemChrs(ApplianceSet.Tables("Apps").Rows(MyCount).Item("TRE_Value16").ToString, True)
             AppClass = ApplianceSet.Tables("Apps").Rows(MyCount).Item("TRE_Value6").ToString
-            TestResults = String.Empty
+            TestList = String.Empty
             ' The appliance's own key is what the Tests table stores as TRE_ID.
             Dim ApplianceTreeId As Long = CLng(ApplianceSet.Tables("Apps").Rows(MyCount).Item("TREK_1_ID"))
             MySQLStr = "SELECT * FROM Tests WHERE TRE_ID=@TreId"
@@ -344,7 +344,7 @@ Public Class frmMain
 
             For Mycnt = 0 To TestsSet.Tables("Tests").Rows.Count - 1
                 Engineer = RemChrs(TestsSet.Tables(0).Rows(Mycnt).Item("TES_Inspector").ToString, True)
-                TestResults = TestsSet.Tables(0).Rows(Mycnt).Item("TES_TestList").ToString
+                TestList = TestsSet.Tables(0).Rows(Mycnt).Item("TES_TestList").ToString
                 ' Every result table below is looked up by the current test's key as TES_ID.
                 TestId = CLng(TestsSet.Tables(0).Rows(Mycnt).Item("TESK_1_ID"))
                 TestDate = ApplianceSet.Tables("Apps").Rows(MyCount).Item("TRE_Value12").ToString
@@ -353,10 +353,10 @@ Public Class frmMain
                 TestsSet.Dispose()
 
                 ' Example: "ValueVisualInspection;ValueRPE;ValueRISO" becomes "Visual-RPE-RISO".
-                TestCode = GetTestCode(TestResults)
+                TestCode = GetTestCode(TestList)
 
                 'Get Visual inspection Data
-                If InStr(TestResults, "ValueVisualInspection") > 0 Then
+                If InStr(TestList, "ValueVisualInspection") > 0 Then
                     MySQLStr = "SELECT * FROM ValueVisualInspection WHERE TES_ID=@TesId"
                     resultsadaptor = New SQLiteDataAdapter(MySQLStr, con)
                     resultsadaptor.SelectCommand.Parameters.AddWithValue("@TesId", TestId)
@@ -395,7 +395,7 @@ Public Class frmMain
                     ResultsSet.Dispose()
                 End If
 
-                If InStr(TestResults, "ValueIEC") > 0 Then
+                If InStr(TestList, "ValueIEC") > 0 Then
                     MySQLStr = "SELECT * FROM ValueIEC WHERE TES_ID=@TesId"
                     resultsadaptor = New SQLiteDataAdapter(MySQLStr, con)
                     resultsadaptor.SelectCommand.Parameters.AddWithValue("@TesId", TestId)
@@ -411,7 +411,7 @@ Public Class frmMain
                     ResultsSet.Dispose()
                 End If
 
-                If InStr(TestResults, "ValueRISO") > 0 Then
+                If InStr(TestList, "ValueRISO") > 0 Then
                     MySQLStr = "SELECT * FROM ValueRISO WHERE TES_ID=@TesId"
 
                     resultsadaptor = New SQLiteDataAdapter(MySQLStr, con)
@@ -431,7 +431,7 @@ Public Class frmMain
                     ResultsSet.Dispose()
                 End If
 
-                If InStr(TestResults, "ValueRPE") > 0 Then
+                If InStr(TestList, "ValueRPE") > 0 Then
                     MySQLStr = "SELECT * FROM ValueRPE WHERE TES_ID=@TesId"
 
                     resultsadaptor = New SQLiteDataAdapter(MySQLStr, con)
@@ -450,7 +450,7 @@ Public Class frmMain
                     ResultsSet.Dispose()
                 End If
 
-                If InStr(TestResults, "ValueIdelta") > 0 Then
+                If InStr(TestList, "ValueIdelta") > 0 Then
                     MySQLStr = "SELECT * FROM ValueIdelta WHERE TES_ID=@TesId"
 
                     resultsadaptor = New SQLiteDataAdapter(MySQLStr, con)
@@ -472,7 +472,7 @@ Public Class frmMain
                     ResultsSet.Dispose()
                 End If
 
-                If InStr(TestResults, "ValueRCD") > 0 Then
+                If InStr(TestList, "ValueRCD") > 0 Then
                     MySQLStr = "SELECT * FROM ValueRCD WHERE TES_ID=@TesId"
 
                     resultsadaptor = New SQLiteDataAdapter(MySQLStr, con)
@@ -492,7 +492,7 @@ Public Class frmMain
                     ResultsSet.Dispose()
                 End If
 
-                If InStr(TestResults, "ValueISUB") > 0 Then
+                If InStr(TestList, "ValueISUB") > 0 Then
                     MySQLStr = "SELECT * FROM ValueISUB WHERE TES_ID=@TesId"
 
                     resultsadaptor = New SQLiteDataAdapter(MySQLStr, con)
@@ -512,7 +512,7 @@ Public Class frmMain
                     ResultsSet.Dispose()
                 End If
 
-                If InStr(TestResults, "ValuePower") > 0 Then
+                If InStr(TestList, "ValuePower") > 0 Then
                     MySQLStr = "SELECT * FROM ValuePower WHERE TES_ID=@TesId"
 
                     resultsadaptor = New SQLiteDataAdapter(MySQLStr, con)
@@ -531,7 +531,7 @@ Public Class frmMain
                     ResultsSet.Dispose()
                 End If
 
-                If InStr(TestResults, "ValueIClamp") > 0 Then
+                If InStr(TestList, "ValueIClamp") > 0 Then
                     MySQLStr = "SELECT * FROM ValueIClamp WHERE TES_ID=@TesId"
 
                     resultsadaptor = New SQLiteDataAdapter(MySQLStr, con)
@@ -550,7 +550,7 @@ Public Class frmMain
                     ResultsSet.Dispose()
                 End If
 
-                If InStr(TestResults, "ValueIt") > 0 Then
+                If InStr(TestList, "ValueIt") > 0 Then
                     MySQLStr = "SELECT * FROM ValueIt WHERE TES_ID=@TesId"
 
                     resultsadaptor = New SQLiteDataAdapter(MySQLStr, con)
@@ -572,7 +572,7 @@ Public Class frmMain
                 ' An appliance with no test rows never reaches this line and gets no CSV row.
                 ' AppCount counts rows written, so RECORD No has no gaps even when some appliances
                 ' are skipped.
-                If TestResults <> String.Empty Then
+                If TestList <> String.Empty Then
                     AppCount = AppCount + 1
                     lblPrompt.Text = "Converting Appliance " & AppCount & " of " & ProgressBar1.Maximum
                     ProgressBar1.Value = MyCount + 1
