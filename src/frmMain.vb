@@ -168,22 +168,22 @@ Public Class frmMain
     ''' </summary>
     Private Function GetLocation(MyId As Long) As String
         Dim LocationAdaptor As System.Data.SQLite.SQLiteDataAdapter
-        Dim TestSet As New DataSet
+        Dim LocationSet As New DataSet
         MySQLStr = "SELECT * FROM Tree WHERE TRE_ElementType= 1 and TREk_1_ID=@Id"
         LocationAdaptor = New SQLiteDataAdapter(MySQLStr, con)
         LocationAdaptor.SelectCommand.Parameters.AddWithValue("@Id", MyId)
 
-        TestSet.Clear()
-        LocationAdaptor.Fill(TestSet, "LOCS")
-        If TestSet.Tables("LOCS").Rows.Count > 0 Then
-            TestLocation = RemChrs(TestSet.Tables("LOCS").Rows(0).Item("TRE_ShortName"), True)
+        LocationSet.Clear()
+        LocationAdaptor.Fill(LocationSet, "LOCS")
+        If LocationSet.Tables("LOCS").Rows.Count > 0 Then
+            TestLocation = RemChrs(LocationSet.Tables("LOCS").Rows(0).Item("TRE_ShortName"), True)
             GetLocation = TestLocation
-            G_LastLocId = TestSet.Tables("LOCS").Rows(0).Item("TRE_ParentId")
+            G_LastLocId = LocationSet.Tables("LOCS").Rows(0).Item("TRE_ParentId")
         Else
             G_LastLocId = 0
         End If
         LocationAdaptor.Dispose()
-        TestSet.Dispose()
+        LocationSet.Dispose()
     End Function
 
     ''' <summary>
@@ -207,7 +207,7 @@ Public Class frmMain
         Dim TestId As Long
         Dim WriteToFile As StreamWriter
         Dim TestList As String = String.Empty
-        Dim MySiteName As String
+        Dim MyLocationName As String
         TestId = 0 : AppCount = 0
         ' A new connection is built on every call, so a second conversion reads the current source
         ' file.
@@ -300,13 +300,13 @@ Public Class frmMain
 
             Loop
 
-            MySiteName = String.Empty
+            MyLocationName = String.Empty
 
             ' Everything except the last (top-most) entry is joined outermost-first into the
             ' location text. With zero or one entry this loop does not run. Example: MyArray =
             ' [KITCHEN, FLOOR 1, MAIN SITE] gives site "MAIN SITE" and location "FLOOR 1 KITCHEN".
             For MyPosition As Long = MyArray.Count - 2 To 0 Step -1
-                MySiteName = MySiteName & MyArray(CInt(MyPosition)) & " "
+                MyLocationName = MyLocationName & MyArray(CInt(MyPosition)) & " "
             Next
 
             If MyArray.Count > 0 Then
@@ -314,10 +314,10 @@ Public Class frmMain
             Else
                 TestSite = "UNKNOWN"
             End If
-            If MySiteName.ToString.TrimEnd(" ") = String.Empty Then
+            If MyLocationName.ToString.TrimEnd(" ") = String.Empty Then
                 TestLocation = "UNKNOWN"
             Else
-                TestLocation = MySiteName.ToString.TrimEnd(" ")
+                TestLocation = MyLocationName.ToString.TrimEnd(" ")
             End If
 
             AppId = ApplianceSet.Tables("Apps").Rows(MyCount).Item("TRE_ShortName").ToString
