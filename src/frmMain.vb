@@ -697,16 +697,16 @@ Public Class frmMain
     ''' </summary>
     Private Function Clean_String(unicodeString As String, Optional MyDivisor As Integer = 0) As String
 
-        Dim oEncAnsi As System.Text.Encoding = System.Text.Encoding.ASCII
+        Dim oEncAscii As System.Text.Encoding = System.Text.Encoding.ASCII
 
         ' Encoding.ASCII swaps every non-ASCII character (for example an ohm or micro sign) for
         ' "?". That is why "?" is stripped below.
         Dim bytesUnicode As Byte() = System.Text.Encoding.Unicode.GetBytes(unicodeString)
-        Dim bytesUtf32 As Byte() = System.Text.Encoding.Convert(System.Text.Encoding.Unicode, oEncAnsi, bytesUnicode)
+        Dim bytesAscii As Byte() = System.Text.Encoding.Convert(System.Text.Encoding.Unicode, oEncAscii, bytesUnicode)
 
-        Dim chars(oEncAnsi.GetCharCount(bytesUtf32, 0, bytesUtf32.Length) - 1) As [Char]
-        oEncAnsi.GetChars(bytesUtf32, 0, bytesUtf32.Length, chars, 0)
-        Dim asciiString As New [String](chars)
+        Dim chars(oEncAscii.GetCharCount(bytesAscii, 0, bytesAscii.Length) - 1) As Char
+        oEncAscii.GetChars(bytesAscii, 0, bytesAscii.Length, chars, 0)
+        Dim asciiString As New String(chars)
 
         ' These checks are case-sensitive, so only lower-case "k" and "m" trigger scaling; "M" is
         ' stripped without scaling. "kVA" and "mA" readings keep their number as shown. Example:
