@@ -29,7 +29,6 @@ Public Class frmMain
     Dim G_LastLocId As Long
     Dim MyData As String
     Dim connectionString As String
-    Dim dbConnection As IDbConnection
     Dim con As SQLiteConnection = New SQLiteConnection()
     Dim MySQLStr As String
     Dim CustomerName As String = String.Empty
@@ -213,8 +212,7 @@ Public Class frmMain
         ' file.
         MyData = "Data Source = " & MySourceFile & ""
         connectionString = "Provider=.NET Framework Data Provider for SQLite;" & MyData
-        dbConnection = New SQLiteConnection(connectionString)
-        con = CType(dbConnection, SQLiteConnection)
+        con = New SQLiteConnection(connectionString)
         If con.State = ConnectionState.Closed Then con.Open()
 
         ' Get customer information
@@ -270,7 +268,7 @@ Public Class frmMain
 
         ConfigAdaptor.Fill(ConfigListSet, "Config")
         If ConfigListSet.Tables("Config").Rows.Count > 0 Then
-            PatTesterSerial = CStr(ConfigListSet.Tables(0).Rows(0).Item("CON_Value").ToString)
+            PatTesterSerial = ConfigListSet.Tables(0).Rows(0).Item("CON_Value").ToString
         End If
         ConfigAdaptor.Dispose()
         ConfigListSet.Dispose()
@@ -314,10 +312,10 @@ Public Class frmMain
             Else
                 TestSite = "UNKNOWN"
             End If
-            If MyLocationName.ToString.TrimEnd(" ") = String.Empty Then
+            If MyLocationName.TrimEnd(" ") = String.Empty Then
                 TestLocation = "UNKNOWN"
             Else
-                TestLocation = MyLocationName.ToString.TrimEnd(" ")
+                TestLocation = MyLocationName.TrimEnd(" ")
             End If
 
             AppId = ApplianceSet.Tables("Apps").Rows(MyCount).Item("TRE_ShortName").ToString
