@@ -19,7 +19,7 @@ Public Class frmMain
     Public Const C_CSVDateEndBN As String = Chr(35) + Chr(44)
     Public Const C_CSVNumStart As String = Chr(34) + Chr(44)
     Public Const C_CSVNumEnd As String = Chr(44) + Chr(34)
-    Public Const C_Comma As String = Chr(34)
+    Public Const C_Quote As String = Chr(34)
     Dim MySourceFile As String = String.Empty
     Dim MyDestinationFile As String = String.Empty
     ''' <summary>
@@ -135,9 +135,9 @@ Public Class frmMain
     ''' </summary>
     Private Function RemChrs(Mystr As String, Optional ToUpper As Boolean = False) As String
 
-        Mystr = Replace(Mystr, Chr(34), String.Empty)
+        Mystr = Replace(Mystr, C_Quote, String.Empty)
         Mystr = Replace(Mystr, Chr(44), " ")
-        Mystr = Replace(Mystr, Chr(13) & Chr(10), " ")
+        Mystr = Replace(Mystr, vbCrLf, " ")
         If ToUpper = True Then If Mystr <> String.Empty Then Mystr = Mystr.ToUpper
 
 
@@ -233,8 +233,8 @@ Public Class frmMain
 
         ' Start writing data to file
         WriteToFile = New StreamWriter(MyDestinationFile)
-        WriteToFile.WriteLine(Chr(34) + "CUSTOMER NAME" + C_CSVCom + "ADDRESS LINE 1" + C_CSVCom + "ADDRESS LINE 2" + C_CSVCom + "ADDRESS LINE 3" + C_CSVCom + "PHONE" + C_CSVCom + "EMAIL" + C_CSVCom + "CONTACT" + Chr(34))
-        WriteToFile.WriteLine(Chr(34) & CustomerName & C_CSVCom & AddressLine1 & C_CSVCom & AddressLine2 & C_CSVCom & AddressLine3 & C_CSVCom & Phone & C_CSVCom & Email & C_CSVCom & Contact & Chr(34))
+        WriteToFile.WriteLine(C_Quote + "CUSTOMER NAME" + C_CSVCom + "ADDRESS LINE 1" + C_CSVCom + "ADDRESS LINE 2" + C_CSVCom + "ADDRESS LINE 3" + C_CSVCom + "PHONE" + C_CSVCom + "EMAIL" + C_CSVCom + "CONTACT" + C_Quote)
+        WriteToFile.WriteLine(C_Quote & CustomerName & C_CSVCom & AddressLine1 & C_CSVCom & AddressLine2 & C_CSVCom & AddressLine3 & C_CSVCom & Phone & C_CSVCom & Email & C_CSVCom & Contact & C_Quote)
 
 
         ' This first appliance query only sets the progress maximum and stops when there are no
@@ -260,7 +260,7 @@ Public Class frmMain
 
 
         ' Write Header Row
-        WriteToFile.WriteLine(Chr(34) + "RECORD No" + C_CSVCom + "APPLIANCE ID" + C_CSVCom + "APPLIANCE DESCRIPTION" + C_CSVCom + "APPLIANCE SERIAL NUMBER" + C_CSVCom + "APPLIANCE MANUFACTURER" + C_CSVCom + "APPLIANCE MODEL" + C_CSVCom + "RETEST PERIOD" + C_CSVCom + "SITE" + C_CSVCom + "LOCATION" + C_CSVCom + "TEST DATE" + C_CSVCom + "NOTES TOP" + C_CSVCom + "NOTES 1" + C_CSVCom + "NOTES 2" + C_CSVCom + "NOTES 3" + C_CSVCom + "ENGINEER" + C_CSVCom + "PAT TESTER SERIAL NUMBER" + C_CSVCom + "OVERALL VISUAL STATUS" + C_CSVCom + "PLUG STATUS" + C_CSVCom + "LEAD STATUS" + C_CSVCom + "CASE STATUS" + C_CSVCom + "MECHANICAL STATUS" + C_CSVCom + "SAFETY FEATURES STATUS" + C_CSVCom + "VISUAL NOTES" + C_CSVCom + "POLARITY STATUS" + C_CSVCom + "FAIL REASON" + C_CSVCom + "APPLIANCE CLASS" + C_CSVCom + "TEST CODE" + C_CSVCom + "INSULATION READING" + C_CSVCom + "INSULATION LIMIT" + C_CSVCom + "INSULATION OUTPUT" + C_CSVCom + "INSULATION PASS" + C_CSVCom + "CONTINUITY READING" + C_CSVCom + "CONTINUITY LIMIT" + C_CSVCom + "CONTINUITY OUTPUT" + C_CSVCom + "CONTINUITY PASS" + C_CSVCom + "LEAKAGE READING" + C_CSVCom + "LEAKAGE LIMIT" + C_CSVCom + "LEAKAGE OUTPUT" + C_CSVCom + "LEAKAGE PASS" + C_CSVCom + "RCD READING 1x 0DEGREES" + C_CSVCom + "RCD READING 1x 180DEGREES" + C_CSVCom + "RCD OUTPUT" + C_CSVCom + "RCD PASS" + C_CSVCom + "SUB LEAKAGE READING" + C_CSVCom + "SUB LEAKAGE LIMIT" + C_CSVCom + "SUB LEAKAGE OUTPUT" + C_CSVCom + "SUB LEAKAGE PASS" + C_CSVCom + "LOAD READING" + C_CSVCom + "LOAD OUTPUT" + C_CSVCom + "LOAD PASS" + C_CSVCom + "CLAMP READING" + C_CSVCom + "CLAMP LIMIT" + C_CSVCom + "CLAMP PASS" + C_CSVCom + "TOUCH LEAKAGE READING" + C_CSVCom + "TOUCH LEAKAGE LIMIT" + C_CSVCom + "TOUCH LEAKAGE OUTPUT" + C_CSVCom + "TOUCH LEAKAGE PASS" + Chr(34))
+        WriteToFile.WriteLine(C_Quote + "RECORD No" + C_CSVCom + "APPLIANCE ID" + C_CSVCom + "APPLIANCE DESCRIPTION" + C_CSVCom + "APPLIANCE SERIAL NUMBER" + C_CSVCom + "APPLIANCE MANUFACTURER" + C_CSVCom + "APPLIANCE MODEL" + C_CSVCom + "RETEST PERIOD" + C_CSVCom + "SITE" + C_CSVCom + "LOCATION" + C_CSVCom + "TEST DATE" + C_CSVCom + "NOTES TOP" + C_CSVCom + "NOTES 1" + C_CSVCom + "NOTES 2" + C_CSVCom + "NOTES 3" + C_CSVCom + "ENGINEER" + C_CSVCom + "PAT TESTER SERIAL NUMBER" + C_CSVCom + "OVERALL VISUAL STATUS" + C_CSVCom + "PLUG STATUS" + C_CSVCom + "LEAD STATUS" + C_CSVCom + "CASE STATUS" + C_CSVCom + "MECHANICAL STATUS" + C_CSVCom + "SAFETY FEATURES STATUS" + C_CSVCom + "VISUAL NOTES" + C_CSVCom + "POLARITY STATUS" + C_CSVCom + "FAIL REASON" + C_CSVCom + "APPLIANCE CLASS" + C_CSVCom + "TEST CODE" + C_CSVCom + "INSULATION READING" + C_CSVCom + "INSULATION LIMIT" + C_CSVCom + "INSULATION OUTPUT" + C_CSVCom + "INSULATION PASS" + C_CSVCom + "CONTINUITY READING" + C_CSVCom + "CONTINUITY LIMIT" + C_CSVCom + "CONTINUITY OUTPUT" + C_CSVCom + "CONTINUITY PASS" + C_CSVCom + "LEAKAGE READING" + C_CSVCom + "LEAKAGE LIMIT" + C_CSVCom + "LEAKAGE OUTPUT" + C_CSVCom + "LEAKAGE PASS" + C_CSVCom + "RCD READING 1x 0DEGREES" + C_CSVCom + "RCD READING 1x 180DEGREES" + C_CSVCom + "RCD OUTPUT" + C_CSVCom + "RCD PASS" + C_CSVCom + "SUB LEAKAGE READING" + C_CSVCom + "SUB LEAKAGE LIMIT" + C_CSVCom + "SUB LEAKAGE OUTPUT" + C_CSVCom + "SUB LEAKAGE PASS" + C_CSVCom + "LOAD READING" + C_CSVCom + "LOAD OUTPUT" + C_CSVCom + "LOAD PASS" + C_CSVCom + "CLAMP READING" + C_CSVCom + "CLAMP LIMIT" + C_CSVCom + "CLAMP PASS" + C_CSVCom + "TOUCH LEAKAGE READING" + C_CSVCom + "TOUCH LEAKAGE LIMIT" + C_CSVCom + "TOUCH LEAKAGE OUTPUT" + C_CSVCom + "TOUCH LEAKAGE PASS" + C_Quote)
 
         ' Get Config serial Tester Serial Number Config Table
         MySQLStr = "SELECT * FROM Config WHERE CON_Key='MeterSerialNumber'"
@@ -580,7 +580,7 @@ Public Class frmMain
                     ' or line break in a value would split the row. RemChrs guards the fields that
                     ' pass through it. AppId, RetestPeriod, TestDate, AppClass, TestCode and
                     ' PatTesterSerial are written as stored.
-                    WriteToFile.WriteLine(Chr(34) & AppCount & C_CSVCom & AppId & C_CSVCom & AppDescription & C_CSVCom & AppSerial & C_CSVCom & AppManufacturer & C_CSVCom & AppModel & C_CSVCom & RetestPeriod & C_CSVCom & TestSite & C_CSVCom & TestLocation & C_CSVCom & TestDate & C_CSVCom & DescTop & C_CSVCom & Desc1 & C_CSVCom & Desc2 & C_CSVCom & Desc3 & C_CSVCom & Engineer & C_CSVCom & PatTesterSerial & C_CSVCom & OverallVisualStatus & C_CSVCom & PlugStatus & C_CSVCom & LeadStatus & C_CSVCom & CaseStatus & C_CSVCom & MechanicalStatus & C_CSVCom & SafetyFeaturesStatus & C_CSVCom & VisualNotes & C_CSVCom & PolarityStatus & C_CSVCom & FailReason & C_CSVCom & AppClass & C_CSVCom & TestCode & C_CSVCom & InsulationResult & C_CSVCom & InsulationLimit & C_CSVCom & InsulationOutput & C_CSVCom & InsulationStatus & C_CSVCom & ContinuityResult & C_CSVCom & ContinuityLimit & C_CSVCom & ContinuityOutput & C_CSVCom & ContinuityStatus & C_CSVCom & LeakageResult & C_CSVCom & LeakageLimit & C_CSVCom & LeakageOutput & C_CSVCom & LeakageStatus & C_CSVCom & RCDResult1Times0Degrees & C_CSVCom & RCDResult1Times180Degrees & C_CSVCom & RCDOutput & C_CSVCom & RCDStatus & C_CSVCom & SubLeakageResult & C_CSVCom & SubLeakageLimit & C_CSVCom & SubLeakageOutput & C_CSVCom & SubLeakageStatus & C_CSVCom & LoadResult & C_CSVCom & LoadOutput & C_CSVCom & LoadStatus & C_CSVCom & ClampResult & C_CSVCom & ClampLimit & C_CSVCom & ClampStatus & C_CSVCom & TouchLeakageResult & C_CSVCom & TouchLeakageLimit & C_CSVCom & TouchLeakageOutput & C_CSVCom & TouchLeakageStatus & Chr(34))
+                    WriteToFile.WriteLine(C_Quote & AppCount & C_CSVCom & AppId & C_CSVCom & AppDescription & C_CSVCom & AppSerial & C_CSVCom & AppManufacturer & C_CSVCom & AppModel & C_CSVCom & RetestPeriod & C_CSVCom & TestSite & C_CSVCom & TestLocation & C_CSVCom & TestDate & C_CSVCom & DescTop & C_CSVCom & Desc1 & C_CSVCom & Desc2 & C_CSVCom & Desc3 & C_CSVCom & Engineer & C_CSVCom & PatTesterSerial & C_CSVCom & OverallVisualStatus & C_CSVCom & PlugStatus & C_CSVCom & LeadStatus & C_CSVCom & CaseStatus & C_CSVCom & MechanicalStatus & C_CSVCom & SafetyFeaturesStatus & C_CSVCom & VisualNotes & C_CSVCom & PolarityStatus & C_CSVCom & FailReason & C_CSVCom & AppClass & C_CSVCom & TestCode & C_CSVCom & InsulationResult & C_CSVCom & InsulationLimit & C_CSVCom & InsulationOutput & C_CSVCom & InsulationStatus & C_CSVCom & ContinuityResult & C_CSVCom & ContinuityLimit & C_CSVCom & ContinuityOutput & C_CSVCom & ContinuityStatus & C_CSVCom & LeakageResult & C_CSVCom & LeakageLimit & C_CSVCom & LeakageOutput & C_CSVCom & LeakageStatus & C_CSVCom & RCDResult1Times0Degrees & C_CSVCom & RCDResult1Times180Degrees & C_CSVCom & RCDOutput & C_CSVCom & RCDStatus & C_CSVCom & SubLeakageResult & C_CSVCom & SubLeakageLimit & C_CSVCom & SubLeakageOutput & C_CSVCom & SubLeakageStatus & C_CSVCom & LoadResult & C_CSVCom & LoadOutput & C_CSVCom & LoadStatus & C_CSVCom & ClampResult & C_CSVCom & ClampLimit & C_CSVCom & ClampStatus & C_CSVCom & TouchLeakageResult & C_CSVCom & TouchLeakageLimit & C_CSVCom & TouchLeakageOutput & C_CSVCom & TouchLeakageStatus & C_Quote)
                 End If
                 ' Result fields are blanked per test so that readings do not carry over into the
                 ' next test's row.
